@@ -31,7 +31,7 @@ Public Class frmMain
         picInputLeft.Width = 2 * picInputLeft.Height
         picInputright.Left = picInputLeft.Right + 8
 
-        Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format24bppRgb)
+        Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
         Dim grs As Graphics
 
         grs = Graphics.FromImage(bm)
@@ -51,7 +51,7 @@ Public Class frmMain
         picInputright.Width = 2 * picInputLeft.Height
         picInputright.Height = picInputLeft.Height
 
-        Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format24bppRgb)
+        Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
         Dim grs As Graphics
 
         grs = Graphics.FromImage(bm)
@@ -316,7 +316,7 @@ Public Class frmMain
         ' DrawImageUnscaled draws at the source's physical size, so the target takes the source
         ' resolution to keep the copy one pixel to one pixel. The narrower target clips off the
         ' other half.
-        bmInputLeft.SetResolution(bmJPS.HorizontalResolution, bmJPS.VerticalResolution)
+        If bmJPS.HorizontalResolution > 0 AndAlso bmJPS.VerticalResolution > 0 Then bmInputLeft.SetResolution(bmJPS.HorizontalResolution, bmJPS.VerticalResolution)
 
         'copy left half
         showProgress(tr("Converting image 1"), 0, ProgressBarStyle.Continuous)
@@ -335,7 +335,7 @@ Public Class frmMain
         'copy right half
         showProgress(tr("Converting image 2"), 0, ProgressBarStyle.Continuous)
         bmInputright = New Bitmap(bmJPS.Width / 2, bmJPS.Height, bmJPS.PixelFormat)
-        bmInputright.SetResolution(bmJPS.HorizontalResolution, bmJPS.VerticalResolution)
+        If bmJPS.HorizontalResolution > 0 AndAlso bmJPS.VerticalResolution > 0 Then bmInputright.SetResolution(bmJPS.HorizontalResolution, bmJPS.VerticalResolution)
         Try
             Dim g As Graphics = Graphics.FromImage(bmInputright)
             ' The negative x moves the right half onto the target's origin.
@@ -375,7 +375,7 @@ Public Class frmMain
             Exit Sub
         End Try
 
-        bmInputLeft.SetResolution(bmTB.HorizontalResolution, bmTB.VerticalResolution)
+        If bmTB.HorizontalResolution > 0 AndAlso bmTB.VerticalResolution > 0 Then bmInputLeft.SetResolution(bmTB.HorizontalResolution, bmTB.VerticalResolution)
 
         'copy left half
         showProgress(tr("Converting image 1"), 0, ProgressBarStyle.Continuous)
@@ -394,7 +394,7 @@ Public Class frmMain
         'copy right half
         showProgress(tr("Converting image 2"), 0, ProgressBarStyle.Continuous)
         bmInputright = New Bitmap(bmTB.Width, bmTB.Height / 2, bmTB.PixelFormat)
-        bmInputright.SetResolution(bmTB.HorizontalResolution, bmTB.VerticalResolution)
+        If bmTB.HorizontalResolution > 0 AndAlso bmTB.VerticalResolution > 0 Then bmInputright.SetResolution(bmTB.HorizontalResolution, bmTB.VerticalResolution)
         Try
             Dim g As Graphics = Graphics.FromImage(bmInputright)
             ' The negative y moves the bottom half up to the target's origin.
@@ -423,7 +423,7 @@ Public Class frmMain
         clearMemory()
 
         Dim bmLeft As New Bitmap(4 * currentFisheye.radius180 * scale, 2 * currentFisheye.radius180 * scale, bmInputLeft.PixelFormat)
-        bmLeft.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
+        If bmInputLeft.HorizontalResolution > 0 AndAlso bmInputLeft.VerticalResolution > 0 Then bmLeft.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
 
         showProgress(tr("Reading left-eye image"), 2)
         If cubeMap.loadImageSource(bmInputLeft) = False Then
@@ -451,6 +451,9 @@ Public Class frmMain
         clearMemory()
 
         If bmInput Is Nothing Then Return Nothing
+        ' Without a numeric angle the input is handed on unchanged, so that toCube's own check
+        ' refuses it.
+        If Not IsNumeric(txtAngle.Text) Then Return bmInput
 
         'get dimensions
         Dim newwidth As Integer
@@ -466,7 +469,7 @@ Public Class frmMain
         If 2 * bmInput.Height <> bmInput.Width Or CDbl(txtAngle.Text) <> 360 Then
             'convert to equirectangular view
             bmOut = New Bitmap(newwidth, newwidth * 0.5, bmInput.PixelFormat)
-            bmOut.SetResolution(bmInput.HorizontalResolution, bmInput.VerticalResolution)
+            If bmInput.HorizontalResolution > 0 AndAlso bmInput.VerticalResolution > 0 Then bmOut.SetResolution(bmInput.HorizontalResolution, bmInput.VerticalResolution)
 
             'determine average skycolour
             Dim col As Color, colRed As Double, colGR As Double, colBL As Double, colSky As Color, colGrnd As Color
@@ -539,7 +542,7 @@ Public Class frmMain
         showProgress(tr("Merging images"), 50, ProgressBarStyle.Marquee)
 
         Dim bmOut As New Bitmap(bmLeft.Width, 2 * bmLeft.Height)
-        bmOut.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
+        If bmInputLeft.HorizontalResolution > 0 AndAlso bmInputLeft.VerticalResolution > 0 Then bmOut.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
         Dim g As Graphics = Graphics.FromImage(bmOut)
         g.DrawImageUnscaled(bmLeft, New Point(0, 0))
         g.DrawImageUnscaled(bmRight, New Point(0, bmLeft.Height))
@@ -568,7 +571,7 @@ Public Class frmMain
         showProgress(tr("Merging images"), 50, ProgressBarStyle.Marquee)
 
         Dim bmOut As New Bitmap(2 * bmLeft.Width, bmLeft.Height)
-        bmOut.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
+        If bmInputLeft.HorizontalResolution > 0 AndAlso bmInputLeft.VerticalResolution > 0 Then bmOut.SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
         Dim g As Graphics = Graphics.FromImage(bmOut)
         g.DrawImageUnscaled(bmLeft, New Point(0, 0))
         g.DrawImageUnscaled(bmRight, New Point(bmLeft.Width, 0))
@@ -646,14 +649,14 @@ Public Class frmMain
             Else
                 faceCount = 6
                 If faceSize > 8000 Then
-                    MsgBox(tr("The maximum cube face size is %i pixels", 8000))
+                    MsgBox(tr("The maximum cube face size is %1 pixels", 8000))
                     Return Nothing
                 End If
             End If
         End If
 
         defaults.cubemap_Size = cmbCubeSize.Text
-        defaults.cubemap_singlefile = seperateFiles
+        defaults.cubemap_singlefile = Not seperateFiles
 
         'setup cubemapping
         Dim cubemap As New clsCubemap
@@ -662,15 +665,13 @@ Public Class frmMain
         'reserve memory for output
         If Not seperateFiles Then
             bmOutputCube(0) = New Bitmap(faceCount * faceSize, faceSize)
-            bmOutputCube(0).SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
+            If bmInputLeft.HorizontalResolution > 0 AndAlso bmInputLeft.VerticalResolution > 0 Then bmOutputCube(0).SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
         Else
             For j = 0 To 6 * pairCount - 1
                 bmOutputCube(j) = New Bitmap(faceSize, faceSize)
-                bmOutputCube(j).SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
+                If bmInputLeft.HorizontalResolution > 0 AndAlso bmInputLeft.VerticalResolution > 0 Then bmOutputCube(j).SetResolution(bmInputLeft.HorizontalResolution, bmInputLeft.VerticalResolution)
             Next
         End If
-
-        registered = True
 
         Dim sw As New Stopwatch
         showProgress(tr("Reading left-eye image"), 2)
@@ -774,11 +775,13 @@ Public Class frmMain
                         cubemap.mapFisheyeToCubePole(bmindex * faceSize, faceSize, rotation, zen, focal)
                     End If
                 End If
+                ' finishingPass averages the supersampled faces before they reach a bitmap: after
+                ' each face for separate files, else once per eye after all six faces. Fish-eye
+                ' faces write their target directly and skip it.
+                If seperateFiles And Not optInputFisheye.Checked Then cubemap.finishingPass()
                 If seperateFiles Then cubemap.releaseTarget()
             Next 'face
-            ' finishingPass runs once per eye, after all six faces and before that eye's source is
-            ' released.
-            cubemap.finishingPass()
+            If Not seperateFiles And Not optInputFisheye.Checked Then cubemap.finishingPass()
             cubemap.releaseSource()
         Next 'pair
         If Not seperateFiles Then cubemap.releaseTarget()
@@ -962,9 +965,9 @@ Public Class frmMain
     ''' </summary>
     Private Function getCore(filename As String) As String
         Dim path = ""
-        Dim words() As String = Split(filename, "\")
+        Dim words() As String = Split(filename, IO.Path.DirectorySeparatorChar)
         For i As Integer = 1 To words.GetUpperBound(0) - 1
-            path += "\" + words(i)
+            path += IO.Path.DirectorySeparatorChar + words(i)
         Next
         Dim core() As String = Split(words(words.GetUpperBound(0)), ".")
         Dim str As String = core(0)
@@ -1042,10 +1045,10 @@ Public Class frmMain
             Dim path As String = ""
             Dim ext() As String = Split(SaveFileDialog1.FileName, ".")
             Dim extension = ext(ext.GetUpperBound(0))
-            Dim words1() As String = Split(SaveFileDialog1.FileName, "\")
+            Dim words1() As String = Split(SaveFileDialog1.FileName, IO.Path.DirectorySeparatorChar)
             path = words1(0)
             For i As Integer = 1 To words1.GetUpperBound(0) - 1
-                path += "\" + words1(i)
+                path += IO.Path.DirectorySeparatorChar + words1(i)
             Next
 
             Dim str2 As String
@@ -1054,11 +1057,11 @@ Public Class frmMain
             If optOutputUnchanged.Checked Then
                 If optOutputStereoLR.Checked Then
                     If bmOutputMain IsNot Nothing Then
-                        str2 = path + "\" + core + "_left." + extension
+                        str2 = path + IO.Path.DirectorySeparatorChar + core + "_left." + extension
                         bmInputLeft.Save(str2, imgFormat)
                     End If
                     If bmOutputMain(1) IsNot Nothing Then
-                        str2 = path + "\" + core + "_right." + extension
+                        str2 = path + IO.Path.DirectorySeparatorChar + core + "_right." + extension
                         bmInputright.Save(str2, imgFormat)
                     End If
                 End If
@@ -1071,11 +1074,11 @@ Public Class frmMain
             If optOutputRect.Checked Then
                 If optOutputStereoLR.Checked Then
                     If bmOutputMain IsNot Nothing Then
-                        str2 = path + "\" + core + "_left." + extension
+                        str2 = path + IO.Path.DirectorySeparatorChar + core + "_left." + extension
                         bmOutputMain(0).Save(str2, imgFormat)
                     End If
                     If bmOutputMain(1) IsNot Nothing Then
-                        str2 = path + "\" + core + "_right." + extension
+                        str2 = path + IO.Path.DirectorySeparatorChar + core + "_right." + extension
                         bmOutputMain(1).Save(str2, imgFormat)
                     End If
                 End If
@@ -1088,7 +1091,7 @@ Public Class frmMain
             If optOutputCube.Checked Then
                 'string the file name on the end
                 For i As Integer = 0 To count - 1
-                    str2 = path + "\" + core + fileExtendSuggestion(i) + "." + extension
+                    str2 = path + IO.Path.DirectorySeparatorChar + core + fileExtendSuggestion(i) + "." + extension
                     bmOutputMain(i).Save(str2, imgFormat)
                 Next
             End If
@@ -1140,7 +1143,7 @@ Public Class frmMain
         pi.Arguments = """" & filename & """"
         ' The helper program in the startup folder prints the image's XMP block as text. Only its
         ' standard output is read; the right eye is the Base64 image stored under GImage:Data.
-        pi.FileName = Application.StartupPath + "\xmp.exe"
+        pi.FileName = Application.StartupPath + IO.Path.DirectorySeparatorChar + "xmp.exe"
         pi.RedirectStandardOutput = True
         pi.RedirectStandardError = True
         pi.UseShellExecute = False
@@ -1216,7 +1219,7 @@ Public Class frmMain
         If n > 0 Then
             Res = Piece(Trim(Mid(xmp, n, 80)), """", 2, 0)
         Else
-            Res = ""
+            Res = "0"
         End If
         Return Res
     End Function

@@ -96,6 +96,8 @@ Module modPers
 
         ny = b.Height / 2  ' assuming the center of the circle is at the center of the photo
         nx = b.Width / 2
+        ' A ring that, with the band outside it, does not fit the picture is no fish-eye of radius r.
+        If nx + r + offSet >= b.Width Or b.Height > 2 * r Then Return False
 
         For y = 0 To b.Height - 1 Step 2
             yOff = y - ny
@@ -103,10 +105,10 @@ Module modPers
             ' determine the two x values of where circle circumference and scan line passes
             radius = Math.Sqrt(r * r - yOff * yOff)
 
-            leftSum += (b.GetPixel(nx - radius, y).R + b.GetPixel(nx - radius, y).G) + b.GetPixel(nx - radius, y).B
-            leftSum += (b.GetPixel(nx + radius, y).R + b.GetPixel(nx + radius, y).G) + b.GetPixel(nx + radius, y).B
-            rightSum += (b.GetPixel(nx - radius - offSet, y).R + b.GetPixel(nx - radius - offSet, y).G) + b.GetPixel(nx - radius - offSet, y).B
-            rightSum += (b.GetPixel(nx + radius + offSet, y).R + b.GetPixel(nx + radius + offSet, y).G) + b.GetPixel(nx + radius + offSet, y).B
+            leftSum += (CInt(b.GetPixel(nx - radius, y).R) + b.GetPixel(nx - radius, y).G) + b.GetPixel(nx - radius, y).B
+            leftSum += (CInt(b.GetPixel(nx + radius, y).R) + b.GetPixel(nx + radius, y).G) + b.GetPixel(nx + radius, y).B
+            rightSum += (CInt(b.GetPixel(nx - radius - offSet, y).R) + b.GetPixel(nx - radius - offSet, y).G) + b.GetPixel(nx - radius - offSet, y).B
+            rightSum += (CInt(b.GetPixel(nx + radius + offSet, y).R) + b.GetPixel(nx + radius + offSet, y).G) + b.GetPixel(nx + radius + offSet, y).B
 
 
         Next
