@@ -218,6 +218,7 @@ Public Class JobTests
 
     <Fact>
     Sub Job12_CreateUnchanged()
+        Assert.Equal("tree", TestProgram.Call("getCore", "/home/me/tree_left.vr.jpg"))
         Open("pair.mpo", TestImages.Mpo(TestImages.Plain(400, 300, TestImages.Red), TestImages.Plain(400, 300, TestImages.Blue)))
         TestProgram.Check("optOutputStereoLR")
         Dim folder = Create("pair.jpg")
