@@ -96,7 +96,8 @@ Module modPers
 
         ny = b.Height / 2  ' assuming the center of the circle is at the center of the photo
         nx = b.Width / 2
-        ' A ring that, with the band outside it, does not fit the picture is no fish-eye of radius r.
+        ' A ring that, with the band outside it, does not fit the picture is no fish-eye of
+        ' radius r.
         If nx + r + offSet >= b.Width Or b.Height > 2 * r Then Return False
 
         For y = 0 To b.Height - 1 Step 2
