@@ -123,7 +123,7 @@ Public Class frmMain
         'discard old images
         clearMemory()
 
-        If LCase(filename) Like "*.jpg" Or LCase(filename) Like "*.png" Or LCase(filename) Like "*.tif" Or LCase(filename) Like "*.tiff" Or LCase(filename) Like "*.jpeg" Then
+        If Not LCase(filename) Like "*.vr.jpg" And (LCase(filename) Like "*.jpg" Or LCase(filename) Like "*.png" Or LCase(filename) Like "*.tif" Or LCase(filename) Like "*.tiff" Or LCase(filename) Like "*.jpeg") Then
             'open image
             If bmInputright IsNot Nothing Then bmInputright.Dispose()
             bmInputright = Nothing
@@ -1417,11 +1417,14 @@ Public Class frmMain
 
     Private Sub mnuRotate90Anti_Click(sender As Object, e As EventArgs) Handles mnuRotate90Anti.Click
         If bmInputLeft IsNot Nothing Then
-            ' Both eyes are rotated in place so that they stay aligned.
+            ' Both eyes are rotated so that they stay aligned. Each is turned as a fresh copy:
+            ' libgdiplus fails on a 90° turn of a bitmap that the PictureBox has drawn.
+            bmInputLeft = bmInputLeft.Clone()
             bmInputLeft.RotateFlip(RotateFlipType.Rotate270FlipNone)
             showImageLeft()
         End If
         If bmInputright IsNot Nothing Then
+            bmInputright = bmInputright.Clone()
             bmInputright.RotateFlip(RotateFlipType.Rotate270FlipNone)
             showImageRight()
         End If

@@ -207,6 +207,11 @@ Public Class JobTests
         Drop(TestImages.Save("right.mpo", TestImages.Mpo(TestImages.Plain(400, 300, Color.Green), TestImages.Plain(400, 300, Color.Yellow))), True)
         Assert.True(TestImages.Near(Color.Green, Pixel("bmInputLeft", 200, 150)))
         Assert.True(TestImages.Near(Color.Yellow, Pixel("bmInputright", 200, 150)))
+
+        ' A Cardboard photo refills both eyes, the right one from GImage:Data.
+        WithXmp(Sub() Drop(TestImages.Save("right.vr.jpg", TestImages.Cardboard(TestImages.Plain(600, 200, TestImages.Red), TestImages.Plain(600, 200, TestImages.Blue), 600, 1200, 150, 600, 200)), True))
+        Assert.True(TestImages.Near(TestImages.Red, Pixel("bmInputLeft", 300, 100)))
+        Assert.True(TestImages.Near(TestImages.Blue, Pixel("bmInputright", 300, 100)))
     End Sub
 
     <Fact>
@@ -368,7 +373,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Sub Job18_EditSwapMirror()
+    Sub Job18_EditSwapMirrorRotate()
         Open("edit.mpo", TestImages.Mpo(TestImages.Jpeg(600, 200, TestImages.Red, Color.Green), TestImages.Plain(600, 200, TestImages.Blue)))
         Dim menu = Sub(name As String) TestProgram.Call(name, Nothing, EventArgs.Empty)
 
@@ -378,8 +383,15 @@ Public Class JobTests
 
         menu("mnuMirrorLeftRight_Click")
         Assert.True(TestImages.Near(Color.Green, Pixel("picInputRight", 100, 100)))
-        ' Rotate 90° left is left out: libgdiplus 6.1 aborts (double free) in GdipImageRotateFlip on a
-        ' bitmap that a PictureBox has shown.
+
+        ' Both eyes have been shown; a left turn moves the right eye's green left half to the bottom.
+        menu("mnuRotate90Anti_Click")
+        Assert.Equal(New Size(200, 600), TestProgram.Run(Function() CType(TestProgram.Field("bmInputLeft"), Bitmap).Size))
+        Assert.True(TestImages.Near(TestImages.Red, Pixel("picInputRight", 100, 100)))
+        Assert.True(TestImages.Near(Color.Green, Pixel("picInputRight", 100, 500)))
+        menu("mnuRotate90Anti_Click")
+        Assert.True(TestImages.Near(Color.Green, Pixel("picInputRight", 500, 100)))
+        Assert.True(TestImages.Near(TestImages.Blue, Pixel("picInputLeft", 300, 100)))
     End Sub
 
     <Fact>
