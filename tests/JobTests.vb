@@ -170,10 +170,15 @@ Public Class JobTests
         Assert.True(Checked("optInputPlanar") And Checked("optOutputUnchanged") And Checked("optOutputStereoSBS"))
     End Sub
 
+    ''' <summary>A 600x200 Cardboard strip of a 1200x600 panorama: a red left eye, a blue right eye.</summary>
+    Private Shared Function CardboardPhoto() As Byte()
+        Return TestImages.Cardboard(TestImages.Plain(600, 200, TestImages.Red), TestImages.Plain(600, 200, TestImages.Blue), 600, 1200, 150, 600, 200)
+    End Function
+
     <Fact>
     Sub Job09_OpenCardboardPhoto()
         WithXmp(Sub()
-                    Open("tree.vr.jpg", TestImages.Cardboard(TestImages.Plain(600, 200, TestImages.Red), TestImages.Plain(600, 200, TestImages.Blue), 600, 1200, 150, 600, 200))
+                    Open("tree.vr.jpg", CardboardPhoto())
                     Assert.True(TestImages.Near(TestImages.Blue, Pixel("bmInputright", 300, 100)))
                     Assert.Equal("180", Text("txtAngle"))
                     Assert.Equal(50.0F, TestProgram.Field("viewPointY"))
@@ -209,7 +214,7 @@ Public Class JobTests
         Assert.True(TestImages.Near(Color.Yellow, Pixel("bmInputright", 200, 150)))
 
         ' A Cardboard photo refills both eyes, the right one from GImage:Data.
-        WithXmp(Sub() Drop(TestImages.Save("right.vr.jpg", TestImages.Cardboard(TestImages.Plain(600, 200, TestImages.Red), TestImages.Plain(600, 200, TestImages.Blue), 600, 1200, 150, 600, 200)), True))
+        WithXmp(Sub() Drop(TestImages.Save("right.vr.jpg", CardboardPhoto()), True))
         Assert.True(TestImages.Near(TestImages.Red, Pixel("bmInputLeft", 300, 100)))
         Assert.True(TestImages.Near(TestImages.Blue, Pixel("bmInputright", 300, 100)))
     End Sub
@@ -386,7 +391,7 @@ Public Class JobTests
 
         ' Both eyes have been shown; a left turn moves the right eye's green left half to the bottom.
         menu("mnuRotate90Anti_Click")
-        Assert.Equal(New Size(200, 600), TestProgram.Run(Function() CType(TestProgram.Field("bmInputLeft"), Bitmap).Size))
+        Assert.Equal(New Size(200, 600), Eye("bmInputLeft").Size)
         Assert.True(TestImages.Near(TestImages.Red, Pixel("picInputRight", 100, 100)))
         Assert.True(TestImages.Near(Color.Green, Pixel("picInputRight", 100, 500)))
         menu("mnuRotate90Anti_Click")
