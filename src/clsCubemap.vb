@@ -290,7 +290,7 @@ Public Class clsCubemap
                                             ' the bounds check. Example: zValue = 1000, newX =
                                             ' π/4, width 2000 gives −1000 + 1000 = 0.
                                             mappedX = -zValue * Math.Tan(newX) + 0.5 * wdt2
-                                            mappedY0 = zValue * Math.Tan(newY) + 0.5 * wdt1
+                                            mappedY0 = zValue * Math.Tan(newY) / Math.Cos(newX) + 0.5 * wdt1
 
 
                                             If (mappedY0 < 0) OrElse (mappedY0 >= wdt1) OrElse (mappedX < 0 Or mappedX >= wdt2) Then Continue For
@@ -355,7 +355,7 @@ Public Class clsCubemap
                                             If newY > 1.57 Or newY < -1.57 Or newZ > 1.57 Or newZ < -1.57 Then Continue For
 
                                             mappedX = -zValue * Math.Tan(newY) + 0.5 * wdt2
-                                            mappedY0 = zValue * Math.Tan(newZ) + 0.5 * wdt1
+                                            mappedY0 = zValue * Math.Tan(newZ) / Math.Cos(newY) + 0.5 * wdt1
 
 
                                             If (mappedY0 < 0) OrElse (mappedY0 >= wdt1) OrElse (mappedX < 0 Or mappedX >= wdt2) Then Continue For
@@ -419,8 +419,8 @@ Public Class clsCubemap
                                         If iii < 0 Then iii += 2 * Math.PI
 
 
-                                        Dim mappedXXX As Integer = 1850 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
-                                        Dim mappedYYY As Integer = 1850 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
+                                        Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
+                                        Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
 
                                         If (mappedXXX < 0 OrElse mappedXXX >= wdt2) OrElse (mappedYYY < 0 OrElse mappedYYY >= wdt1) Then Continue For
 
@@ -540,8 +540,8 @@ Public Class clsCubemap
                                     tmp2 = Math.Sin(newX)
                                     Dim iii As Single = Math.Atan2(tmp1, tmp2)
                                     If iii < 0 Then iii += 2 * Math.PI
-                                    Dim mappedXXX As Integer = 1850 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
-                                    Dim mappedYYY As Integer = 1850 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
+                                    Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
+                                    Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
 
                                     If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < wdt2 And mappedYYY < wdt1 Then
                                         rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)

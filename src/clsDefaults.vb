@@ -44,7 +44,8 @@ Public Class clsDefaults
             iniFile.WriteLine("SingleFile = " & Chr(34) & make01(cubemap_singlefile) & Chr(34))
             iniFile.WriteLine("")
             iniFile.WriteLine("[Planar]")
-            iniFile.WriteLine("PlanarHorizontalAngle = " & Chr(34) & planar_Angle & Chr(34))
+            ' Written with a decimal point, which Val in load reads in any culture.
+            iniFile.WriteLine("PlanarHorizontalAngle = " & Chr(34) & planar_Angle.ToString(Globalization.CultureInfo.InvariantCulture) & Chr(34))
             iniFile.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -81,7 +82,7 @@ Public Class clsDefaults
                 If InStr(vLine, "=") > 0 Then
                     ksetting = LCase(Trim(Split(vLine, "=")(0)))
                     ' Quotes that save wrapped around each value are removed here.
-                    sValue = Replace(Trim(Split(vLine, "=")(1)), Chr(34), "")
+                    sValue = Replace(Trim(Split(vLine, "=", 2)(1)), Chr(34), "")
                 End If
 
                 If ksetting = LCase("DefaultOpenPath") Then

@@ -132,8 +132,9 @@ Public Class frmMain
             Try
                 bmInputright = New Bitmap(filename)
             Catch ex As Exception
-                MsgBox(tr("%1\n\nImage not recognised or it is too big", ex.Message))
+                ' The box still shows the disposed image, and the message repaints the form.
                 showDropRight()
+                MsgBox(tr("%1\n\nImage not recognised or it is too big", ex.Message))
                 showProgress("")
                 Exit Sub
             End Try
@@ -253,8 +254,9 @@ Public Class frmMain
             bmInputLeft = New Bitmap(filename)
 
         Catch ex As Exception
-            MsgBox(tr("%1\n\nImage not recognised or it is too big", ex.Message))
+            ' The box still shows the disposed image, and the message repaints the form.
             showDropLeft()
+            MsgBox(tr("%1\n\nImage not recognised or it is too big", ex.Message))
             Exit Sub
         End Try
         ' The 4:1 test must come before "Width > 2 * Height", which a 4:1 image also passes. Such
@@ -323,6 +325,7 @@ Public Class frmMain
         Try
             Dim g As Graphics = Graphics.FromImage(bmInputLeft)
             g.DrawImageUnscaled(bmJPS, New Point(0, 0))
+            g.Dispose()
             showProgress(tr("Showing image 1"), 0, ProgressBarStyle.Continuous)
         Catch ex As Exception
             showException(ex, "loadJPS")
@@ -340,11 +343,13 @@ Public Class frmMain
             Dim g As Graphics = Graphics.FromImage(bmInputright)
             ' The negative x moves the right half onto the target's origin.
             g.DrawImageUnscaled(bmJPS, New Point(-bmJPS.Width / 2, 0))
+            g.Dispose()
         Catch ex As Exception
             showException(ex, "loadJPS.3")
             showProgress("")
             Exit Sub
         End Try
+        bmJPS.Dispose()
         showProgress(tr("Showing image 2"), 0, ProgressBarStyle.Continuous)
         showImageRight()
 
@@ -1122,6 +1127,7 @@ Public Class frmMain
         ' Neither memory stream is closed, because a Bitmap made from a stream needs that stream
         ' for its whole lifetime. Decoding the full byte array yields only the first image.
         Dim str1 As New IO.MemoryStream(ar)
+        bmInputLeft.Dispose()
         bmInputLeft = New Bitmap(str1)
         showImageLeft()
 
@@ -1150,7 +1156,11 @@ Public Class frmMain
         pi.WindowStyle = ProcessWindowStyle.Hidden
         pi.CreateNoWindow = True
         Dim p1 As Process = Process.Start(pi)
+        ' Standard error is drained unread, so that a full pipe cannot stall the helper.
+        p1.BeginErrorReadLine()
         Dim strm As String = p1.StandardOutput.ReadToEnd()
+        p1.WaitForExit()
+        p1.Close()
         Dim start As Integer
         ' InStr returns 0 when the tag is absent, so start is then exactly 15, the length of the
         ' searched text. That is why the test below needs start > 15.

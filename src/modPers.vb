@@ -7,12 +7,13 @@ Module modPers
         Const radius As Integer = 30
         Const threshold As Integer = 240
         Const offside As Integer = 300
-        ' Any unreadable file or out-of-range pixel throws and is silently skipped by the empty
-        ' Catch.
+        ' Any unreadable file or out-of-range pixel throws and is silently skipped by the Catch,
+        ' which only frees the bitmap.
         For Each fileName As String In Directory.GetFiles(photoPath, "img*.jpg", SearchOption.AllDirectories)
             Console.WriteLine(fileName)
+            Dim bmp As Bitmap = Nothing
             Try
-                Dim bmp As Bitmap = New Bitmap(fileName)
+                bmp = New Bitmap(fileName)
                 ' The four corners must be near black, with each channel below 30.
                 If bmp.GetPixel(offside, offside).R < radius And
                         bmp.GetPixel(offside, offside).G < radius And
@@ -23,9 +24,9 @@ Module modPers
                         If bmp.GetPixel(bmp.Width - offside, bmp.Height - offside).R < radius And
                         bmp.GetPixel(bmp.Width - offside, bmp.Height - offside).G < radius And
                         bmp.GetPixel(bmp.Width - offside, bmp.Height - offside).B < radius Then
-                            If bmp.GetPixel(0, bmp.Height - offside).R < radius And
-                        bmp.GetPixel(offside, bmp.Height - 1).G < radius And
-                        bmp.GetPixel(offside, bmp.Height - 1).B < radius Then
+                            If bmp.GetPixel(offside, bmp.Height - offside).R < radius And
+                        bmp.GetPixel(offside, bmp.Height - offside).G < radius And
+                        bmp.GetPixel(offside, bmp.Height - offside).B < radius Then
                                 ' The summed brightness near the centre must exceed 240.
                                 If bmp.GetPixel(bmp.Width / 2 - 1, bmp.Height / 3 - 1).R + bmp.GetPixel(bmp.Width / 2 - 1, bmp.Height / 3 - 1).G +
                             bmp.GetPixel(bmp.Width / 2, bmp.Height / 3).B > threshold Then
@@ -38,7 +39,7 @@ Module modPers
                 bmp.Dispose()
                 bmp = Nothing
             Catch ex As Exception
-
+                If bmp IsNot Nothing Then bmp.Dispose()
             End Try
             GC.Collect(2)
             Application.DoEvents()
@@ -51,8 +52,9 @@ Module modPers
         Const photoPath = "Q:\docs\photo"
         For Each fileName As String In Directory.GetFiles(photoPath, "dsc*.jpg", SearchOption.AllDirectories)
             Console.WriteLine(fileName)
+            Dim bmp As Bitmap = Nothing
             Try
-                Dim bmp As Bitmap = New Bitmap(fileName)
+                bmp = New Bitmap(fileName)
 
                 If isFishEye(bmp, 1837) Then
 
@@ -69,7 +71,7 @@ Module modPers
                 bmp.Dispose()
                 bmp = Nothing
             Catch ex As Exception
-
+                If bmp IsNot Nothing Then bmp.Dispose()
             End Try
             ' Frees each bitmap's memory and keeps the window responsive during long scans.
             GC.Collect(2)
@@ -96,12 +98,14 @@ Module modPers
 
         ny = b.Height / 2  ' assuming the center of the circle is at the center of the photo
         nx = b.Width / 2
-        ' A ring that, with the band outside it, does not fit the picture is no fish-eye of
-        ' radius r.
-        If nx + r + offSet >= b.Width Or b.Height > 2 * r Then Return False
+        ' A ring that, with the band outside it, does not fit the picture's width is no fish-eye
+        ' of radius r.
+        If nx + r + offSet >= b.Width Then Return False
 
         For y = 0 To b.Height - 1 Step 2
             yOff = y - ny
+            ' Rows above or below the circle do not cross it.
+            If Math.Abs(yOff) > r Then Continue For
 
             ' determine the two x values of where circle circumference and scan line passes
             radius = Math.Sqrt(r * r - yOff * yOff)

@@ -103,6 +103,22 @@ Public Class JobTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Hands a file that is no image to a load method while box shows an image and is due a
+    ''' repaint, as under the closed Open dialog: refused, with the drop text back in the box.
+    ''' </summary>
+    Private Shared Sub OpenBroken(box As String, method As String)
+        TestProgram.Messages.Clear()
+        Dim broken = TestImages.Save("broken.jpg", System.Text.Encoding.ASCII.GetBytes("no image"))
+        TestProgram.Run(Sub()
+                            CType(TestProgram.Field(box), PictureBox).Invalidate()
+                            GetType(PanoConvertor.frmMain).GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(TestProgram.Main(), {broken})
+                        End Sub)
+        Assert.EndsWith("Image not recognised or it is too big", TestProgram.Messages.Single())
+        Dim size As Size = TestProgram.Run(Function() CType(TestProgram.Field(box), PictureBox).Image.Size)
+        Assert.Equal(Color.LightBlue.ToArgb(), Pixel(box, size.Width - 2, size.Height - 2).ToArgb())
+    End Sub
+
     <Fact>
     Sub Job02_OpenPanorama()
         Open("pano2to1.jpg", TestImages.Jpeg(2000, 1000, TestImages.Red, TestImages.Blue))
@@ -110,6 +126,7 @@ Public Class JobTests
         Assert.Equal("360", Text("txtAngle"))
         Assert.Equal("2000 x 1000 (2 MP)", Text("lblSize"))
         Assert.Same(Eye("bmInputLeft"), TestProgram.Run(Function() CType(TestProgram.Field("picInputLeft"), PictureBox).Image))
+        OpenBroken("picInputLeft", "dropfile")
     End Sub
 
     <Fact>
@@ -145,6 +162,10 @@ Public Class JobTests
     <Fact>
     Sub Job06_OpenFishEyePhoto()
         Open("fisheye.jpg", TestImages.FishEye(4000, 3000, 1850))
+        Assert.True(Checked("optInputFisheye"))
+
+        ' A portrait frame taller than the ring, so that rows above and below it miss the circle.
+        Open("fisheye_portrait.jpg", TestImages.FishEye(3800, 4200, 1850))
         Assert.True(Checked("optInputFisheye"))
     End Sub
 
@@ -208,6 +229,7 @@ Public Class JobTests
         Drop(TestImages.Save("right.jpg", TestImages.Plain(400, 300, TestImages.Blue)), True)
         Assert.True(TestImages.Near(TestImages.Red, Pixel("bmInputLeft", 200, 150)))
         Assert.True(TestImages.Near(TestImages.Blue, Pixel("bmInputright", 200, 150)))
+        OpenBroken("picInputRight", "dropfileRight")
 
         Drop(TestImages.Save("right.mpo", TestImages.Mpo(TestImages.Plain(400, 300, Color.Green), TestImages.Plain(400, 300, Color.Yellow))), True)
         Assert.True(TestImages.Near(Color.Green, Pixel("bmInputLeft", 200, 150)))
@@ -300,6 +322,10 @@ Public Class JobTests
         Assert.Equal(1, CreateOnly())
         Assert.Equal(New Size(6 * 600, 600), Output()(0).Size)
         Assert.True(Brightness(Output()(0)) > 30)
+        ' The photo's top edge stays straight on the face it lies on (the strip's last): row 75 at
+        ' every column.
+        Assert.True(TestImages.Near(Color.Black, Output()(0).GetPixel(5 * 600 + 30, 60)))
+        Assert.False(TestImages.Near(Color.Black, Output()(0).GetPixel(5 * 600 + 30, 90)))
 
         Open("cubefisheye.jpg", TestImages.FishEye(4000, 3000, 1850))
         TestProgram.Run(Sub() CType(TestProgram.Field("txtAngle"), TextBox).Text = "180")
