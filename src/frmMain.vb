@@ -63,7 +63,7 @@ Public Class frmMain
         picInputright.Refresh()
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         convertAll()
         'setup controls
         cmdConvert.Top = frameCubemap.Top
@@ -1298,7 +1298,7 @@ Public Class frmMain
     ''' <summary>
     ''' Restores the stereo layout last used with the Unchanged projection.
     ''' </summary>
-    Private Sub optOutputCylinder_CheckedChanged(sender As Object, e As EventArgs) Handles optOutputUnchanged.CheckedChanged
+    Private Sub optOutputUnchanged_CheckedChanged(sender As Object, e As EventArgs) Handles optOutputUnchanged.CheckedChanged
         If CType(sender, RadioButton).Checked Then
             optOutputStereoLR.Enabled = True
             optOutputStereoSBS.Enabled = True

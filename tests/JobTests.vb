@@ -94,7 +94,7 @@ Public Class JobTests
 
     <Fact>
     Sub Job01_StartShowsMainWindowUnregisteredWithDropTexts()
-        TestProgram.Call("Form1_Load", Nothing, EventArgs.Empty)
+        TestProgram.Call("frmMain_Load", Nothing, EventArgs.Empty)
         Assert.EndsWith("UNREGISTERED", CStr(TestProgram.Run(Function() TestProgram.Main().Text)))
         For Each box In {"picInputLeft", "picInputRight"}
             Dim size As Size = TestProgram.Run(Function() CType(TestProgram.Field(box), PictureBox).Image.Size)
@@ -441,7 +441,7 @@ Public Class JobTests
                             CType(TestProgram.Field("optOutputCube"), RadioButton).Checked = False
                             CType(TestProgram.Field("optCubeSingle"), RadioButton).Checked = True
                         End Sub)
-        TestProgram.Call("Form1_Load", Nothing, EventArgs.Empty)
+        TestProgram.Call("frmMain_Load", Nothing, EventArgs.Empty)
         Assert.True(Checked("optOutputCube"))
         Assert.True(Checked("optCubeSep"))
         Assert.Equal("1024", Text("cmbCubeSize"))
