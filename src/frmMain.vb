@@ -29,7 +29,7 @@ Public Class frmMain
     ''' </summary>
     Private Sub showDropLeft()
         picInputLeft.Width = 2 * picInputLeft.Height
-        picInputright.Left = picInputLeft.Right + 8
+        picInputRight.Left = picInputLeft.Right + 8
 
         Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
         Dim grs As Graphics
@@ -48,8 +48,8 @@ Public Class frmMain
     ''' Must run after showDropLeft, since it takes its height from the left box.
     ''' </summary>
     Private Sub showDropRight()
-        picInputright.Width = 2 * picInputLeft.Height
-        picInputright.Height = picInputLeft.Height
+        picInputRight.Width = 2 * picInputLeft.Height
+        picInputRight.Height = picInputLeft.Height
 
         Dim bm As New Bitmap(picInputLeft.Width, picInputLeft.Height, Drawing.Imaging.PixelFormat.Format32bppRgb)
         Dim grs As Graphics
@@ -59,8 +59,8 @@ Public Class frmMain
 
         grs.DrawString(tr("Drop right-eye of a stereo image here (optional)"), New Font(Me.Font.FontFamily, 12), New SolidBrush(Color.Black), New Point(8, 8))
 
-        picInputright.Image = bm
-        picInputright.Refresh()
+        picInputRight.Image = bm
+        picInputRight.Refresh()
     End Sub
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -705,7 +705,7 @@ Public Class frmMain
         For pair As Integer = 0 To pairCount - 1
             'switch images
             If pair = 1 Then
-                cubemap.loadImageSource(bmright)
+                cubemap.loadImageSource(bmRight)
             End If
             For face As Integer = 0 To 5
                 showProgress(tr("Transforming face %1", 6 * pair + face), lastprogress + (100 - lastprogress) * (6 * pair + (face)) / (6 * pairCount))
@@ -1241,12 +1241,12 @@ Public Class frmMain
             ' The box keeps the image's aspect ratio. E.g. 4000x2000 shows "4000 x 2000 (8 MP)";
             ' images under 2 MP get no megapixel suffix.
             picInputLeft.Width = picInputLeft.Height * bmInputLeft.Width / bmInputLeft.Height
-            picInputright.Left = picInputLeft.Right + 8
+            picInputRight.Left = picInputLeft.Right + 8
             lblSize.Text = bmInputLeft.Width & " x " & bmInputLeft.Height
             Dim mp As Double = bmInputLeft.Width * bmInputLeft.Height / 1000000
             If mp >= 2 Then lblSize.Text += " (" & Format(mp, "0") & " MP)"
         End If
-        picInputright.Refresh()
+        picInputRight.Refresh()
     End Sub
 
     Private Sub showImageRight()
@@ -1254,10 +1254,10 @@ Public Class frmMain
             showDropRight()
             Exit Sub
         End If
-        picInputright.Image = bmInputright
-        picInputright.Height = picInputLeft.Height
-        picInputright.Width = picInputLeft.Height * bmInputright.Width / bmInputright.Height
-        picInputright.Refresh()
+        picInputRight.Image = bmInputright
+        picInputRight.Height = picInputLeft.Height
+        picInputRight.Width = picInputLeft.Height * bmInputright.Width / bmInputright.Height
+        picInputRight.Refresh()
     End Sub
 
     Private Sub mnuOpen_Click(sender As Object, e As EventArgs) Handles mnuOpen.Click
@@ -1279,7 +1279,7 @@ Public Class frmMain
         If paths Is Nothing OrElse paths.GetUpperBound(0) < 0 Then
             Exit Sub
         Else
-            If (e.X > picInputright.PointToScreen(New Point(0, 0)).X And e.X < picInputright.PointToScreen(New Point(picInputright.Width, 0)).X) And (e.Y >= picInputright.PointToScreen(New Point(0, 0)).Y And e.Y < picInputright.PointToScreen(New Point(0, picInputright.Height)).Y) Then
+            If (e.X > picInputRight.PointToScreen(New Point(0, 0)).X And e.X < picInputRight.PointToScreen(New Point(picInputRight.Width, 0)).X) And (e.Y >= picInputRight.PointToScreen(New Point(0, 0)).Y And e.Y < picInputRight.PointToScreen(New Point(0, picInputRight.Height)).Y) Then
                 dropfileRight(paths(0))
             Else
                 dropfile(paths(0))
