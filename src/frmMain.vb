@@ -20,7 +20,7 @@ Public Class frmMain
     ''' <summary>
     ''' Preview boxes for output slots 2 to 11, created on demand by showOutput.
     ''' </summary>
-    Dim bmOutputRest(9) As PictureBox
+    Dim picOutputRest(9) As PictureBox
     Dim currentFisheye As New clsFisheyeCalibration()
 
     ''' <summary>
@@ -700,8 +700,8 @@ Public Class frmMain
         showProgress(tr("Transforming face %1", 1), 4)
         lastprogress = ProgressBar1.Value
         'loop over sides
-        Dim AzimuthOffset As Single = viewAngle / 360 * 2 * Math.PI
-        Dim LatitudeOffset As Single = viewAngle * bmLeft.Height / bmLeft.Width / 360 * 2 * Math.PI
+        Dim widthAngle As Single = viewAngle / 360 * 2 * Math.PI
+        Dim heightAngle As Single = viewAngle * bmLeft.Height / bmLeft.Width / 360 * 2 * Math.PI
         For pair As Integer = 0 To pairCount - 1
             'switch images
             If pair = 1 Then
@@ -761,9 +761,9 @@ Public Class frmMain
                 End If
                 If optInputSphere.Checked Then
                     If face < 4 Then
-                        cubemap.mapSphereToCube(bmindex * faceSize, faceSize, rotation, AzimuthOffset, LatitudeOffset)
+                        cubemap.mapSphereToCube(bmindex * faceSize, faceSize, rotation, widthAngle, heightAngle)
                     Else
-                        cubemap.mapSphereToCubePole(bmindex * faceSize, faceSize, rotation, zen, AzimuthOffset, LatitudeOffset)
+                        cubemap.mapSphereToCubePole(bmindex * faceSize, faceSize, rotation, zen, widthAngle, heightAngle)
                     End If
                 ElseIf optInputPlanar.Checked Then
                     Dim focal As Single = 0.5 * bmLeft.Width / Math.Tan((0.5 * Val(txtAngle.Text)) / 360 * 2 * Math.PI)
@@ -942,22 +942,22 @@ Public Class frmMain
         'clear old output
         For j = 0 To bmOutputMain.GetUpperBound(0) - 2
             If bmOutputMain(j + 2) IsNot Nothing Then
-                If bmOutputRest(j) Is Nothing Then
-                    bmOutputRest(j) = New PictureBox
-                    Panel4.Controls.Add(bmOutputRest(j))
+                If picOutputRest(j) Is Nothing Then
+                    picOutputRest(j) = New PictureBox
+                    Panel4.Controls.Add(picOutputRest(j))
                 End If
-                bmOutputRest(j).Image = bmOutputMain(j + 2)
-                bmOutputRest(j).Height = picOutputMain.Height
-                bmOutputRest(j).Left = picOutputRight.Right + 8 + (8 + picOutputMain.Width) * j
+                picOutputRest(j).Image = bmOutputMain(j + 2)
+                picOutputRest(j).Height = picOutputMain.Height
+                picOutputRest(j).Left = picOutputRight.Right + 8 + (8 + picOutputMain.Width) * j
                 ' Extra boxes take their aspect ratio from slot 1, since all cube faces share one
                 ' size.
-                bmOutputRest(j).Width = picOutputMain.Height * bmOutputMain(1).Width / bmOutputMain(1).Height
-                bmOutputRest(j).SizeMode = PictureBoxSizeMode.StretchImage
-                bmOutputRest(j).Visible = True
-                bmOutputRest(j).Refresh()
+                picOutputRest(j).Width = picOutputMain.Height * bmOutputMain(1).Width / bmOutputMain(1).Height
+                picOutputRest(j).SizeMode = PictureBoxSizeMode.StretchImage
+                picOutputRest(j).Visible = True
+                picOutputRest(j).Refresh()
             Else
-                If bmOutputRest(j) IsNot Nothing Then
-                    bmOutputRest(j).Visible = False
+                If picOutputRest(j) IsNot Nothing Then
+                    picOutputRest(j).Visible = False
                 End If
             End If
         Next
