@@ -1,5 +1,4 @@
 Imports System.Drawing.Imaging
-Imports System.Globalization
 
 ''' <summary>
 ''' Main form. It holds the left and right input bitmaps and up to twelve output bitmaps, and drives
@@ -207,7 +206,6 @@ Public Class frmMain
         ' "*.vr.jpg" must be tested before the generic image extensions, because such names also
         ' match "*.jpg". The name is lower-cased so that upper-case extensions match too.
         If LCase(filename) Like "*.vr.jpg" Then
-            optInputSphere.Checked = True
             optInputSphere.Checked = True
             loadCardboard(filename)
             filenameInputLeft = filename
@@ -678,7 +676,6 @@ Public Class frmMain
             Next
         End If
 
-        Dim sw As New Stopwatch
         showProgress(tr("Reading left-eye image"), 2)
         'switch images
         If cubemap.loadImageSource(bmLeft) = False Then
@@ -1112,7 +1109,6 @@ Public Class frmMain
 
         'chop image into two JPGs
         Dim ar() As Byte = IO.File.ReadAllBytes(filename)
-        Dim str As New IO.MemoryStream
         Dim startOfSecondEye As Integer = 0
         ' Scans for the start of an embedded JPEG (a start-of-image marker followed by an APP1
         ' segment). The scan begins at offset 1, so the first image at offset 0 is skipped, and
@@ -1126,13 +1122,13 @@ Public Class frmMain
 
         ' Neither memory stream is closed, because a Bitmap made from a stream needs that stream
         ' for its whole lifetime. Decoding the full byte array yields only the first image.
-        Dim str1 As New IO.MemoryStream(ar)
+        Dim leftStream As New IO.MemoryStream(ar)
         bmInputLeft.Dispose()
-        bmInputLeft = New Bitmap(str1)
+        bmInputLeft = New Bitmap(leftStream)
         showImageLeft()
 
-        Dim str2 As New IO.MemoryStream(ar, startOfSecondEye, ar.GetUpperBound(0) + 1 - startOfSecondEye)
-        bmInputright = New Bitmap(str2)
+        Dim rightStream As New IO.MemoryStream(ar, startOfSecondEye, ar.GetUpperBound(0) + 1 - startOfSecondEye)
+        bmInputright = New Bitmap(rightStream)
         showImageRight()
 
     End Sub
@@ -1141,8 +1137,6 @@ Public Class frmMain
         'read left image with XMP data in it
         bmInputLeft = New Bitmap(filename)
         showImageLeft()
-
-        Dim p As New Process
 
         'call exif
         Dim pi As ProcessStartInfo = New ProcessStartInfo()
@@ -1158,20 +1152,20 @@ Public Class frmMain
         Dim p1 As Process = Process.Start(pi)
         ' Standard error is drained unread, so that a full pipe cannot stall the helper.
         p1.BeginErrorReadLine()
-        Dim strm As String = p1.StandardOutput.ReadToEnd()
+        Dim xmp As String = p1.StandardOutput.ReadToEnd()
         p1.WaitForExit()
         p1.Close()
         Dim start As Integer
         ' InStr returns 0 when the tag is absent, so start is then exactly 15, the length of the
         ' searched text. That is why the test below needs start > 15.
-        start = InStr(strm, "GImage:Data = """) + Len("GImage:Data = """)
+        start = InStr(xmp, "GImage:Data = """) + Len("GImage:Data = """)
         ' With -debug on the command line, the raw helper output is written to debug.txt in the
         ' current directory. A write failure is reported and loading continues.
         If InStr(Command(), "-debug") > 0 Then
             Try
 
                 Dim sw As System.IO.StreamWriter = System.IO.File.CreateText("debug.txt")
-                sw.Write(strm)
+                sw.Write(xmp)
                 sw.Close()
 
             Catch ex As Exception
@@ -1182,8 +1176,8 @@ Public Class frmMain
         End If
 
         If start > 15 Then
-            Dim finish As Integer = InStr(start, strm, """")
-            Dim d As String = Mid(strm, start, finish - start)
+            Dim finish As Integer = InStr(start, xmp, """")
+            Dim d As String = Mid(xmp, start, finish - start)
             ' Pads the Base64 text to a multiple of four characters, e.g. 10 characters get "=="
             ' and 12 get nothing.
             Dim c As Integer = (4 - (Len(d) Mod 4))
@@ -1191,8 +1185,8 @@ Public Class frmMain
 
             Dim ar() As Byte = System.Convert.FromBase64String(d)
 
-            Dim str2 As New IO.MemoryStream(ar)
-            bmInputright = New Bitmap(str2)
+            Dim rightStream As New IO.MemoryStream(ar)
+            bmInputright = New Bitmap(rightStream)
 
         Else
             showError(filename, tr("Not a cardboard image"))
@@ -1200,23 +1194,23 @@ Public Class frmMain
         End If
 
         'get info from XMP data
-        Dim CroppedAreaImageWidth As Integer = xmpGetValue(strm, "GPano:CroppedAreaImageWidthPixels")
-        Dim FullPanoWidth As Integer = xmpGetValue(strm, "GPano:FullPanoWidthPixels")
+        Dim CroppedAreaImageWidth As Integer = xmpGetValue(xmp, "GPano:CroppedAreaImageWidthPixels")
+        Dim FullPanoWidth As Integer = xmpGetValue(xmp, "GPano:FullPanoWidthPixels")
         Dim horizontalAngle As Single = 360
         If CroppedAreaImageWidth > 0 And FullPanoWidth > 0 And CroppedAreaImageWidth <> FullPanoWidth Then
             ' e.g. a crop 3000 pixels wide in a 6000-pixel full panorama gives 180°.
             horizontalAngle = 360 * CroppedAreaImageWidth / FullPanoWidth
-            txtAngle.Text = Format(horizontalAngle, "0.0").ToString(CultureInfo.InvariantCulture)
+            txtAngle.Text = Format(horizontalAngle, "0.0")
         End If
         txtAngle.Text = horizontalAngle
 
-        Dim PosePitchDegrees As Integer = xmpGetValue(strm, "GPano:CroppedAreaTopPixels")
-        Dim FullPanoHeight As Integer = xmpGetValue(strm, "GPano:FullPanoHeightPixels")
-        Dim CroppedAreaImageHeight As Integer = xmpGetValue(strm, "GPano:CroppedAreaImageHeightPixels")
+        Dim CroppedAreaTop As Integer = xmpGetValue(xmp, "GPano:CroppedAreaTopPixels")
+        Dim FullPanoHeight As Integer = xmpGetValue(xmp, "GPano:FullPanoHeightPixels")
+        Dim CroppedAreaImageHeight As Integer = xmpGetValue(xmp, "GPano:CroppedAreaImageHeightPixels")
         ' Distance of the cropped area from vertical centring. E.g. full height 3000, cropped
         ' height 1000 and top 900 give 900 - 1000 = -100. viewPointY becomes 100, and create
         ' passes -100 to toRectangular, so the image sits 100 px above centre.
-        Dim CenterOffset As Integer = PosePitchDegrees - 0.5 * (FullPanoHeight - CroppedAreaImageHeight)
+        Dim CenterOffset As Integer = CroppedAreaTop - 0.5 * (FullPanoHeight - CroppedAreaImageHeight)
         viewPointY = -CenterOffset
         showImageRight()
 
