@@ -206,7 +206,7 @@ Public Class clsCubemap
                                             ' Angle from the face centre minus π/2. At the centre,
                                             ' pX = pY = 0 gives −dir × π/2; with heightAngle = π
                                             ' and dir = 1 that is source row 0.
-                                            newZ = dir * (-1.5707963267948966 + Math.Atan2(Math.Sqrt(pX * pX + pY * pY), pZ))
+                                            newZ = dir * (-Math.PI / 2 + Math.Atan2(Math.Sqrt(pX * pX + pY * pY), pZ))
 
                                             newY = dir * Math.Atan2(pX, pY) + angX0
 
@@ -344,7 +344,7 @@ Public Class clsCubemap
 
                                             point3Norm = Math.Sqrt(pX * pX + pY * pY + pZ * pZ)
 
-                                            newZ = dir * (-1.5707963267948966 + Math.Atan2(Math.Sqrt(pX * pX + pY * pY), pZ))
+                                            newZ = dir * (-Math.PI / 2 + Math.Atan2(Math.Sqrt(pX * pX + pY * pY), pZ))
 
                                             newY = dir * Math.Atan2(pX, pY) + angX0
 
@@ -533,7 +533,7 @@ Public Class clsCubemap
 
                                     point3Norm = Math.Sqrt(pX * pX + pY0 * pY0 + 1)
 
-                                    newX = dir * (-1.5707963267948966 + Math.Atan2(Math.Sqrt(pX * pX + pY0 * pY0), 1))
+                                    newX = dir * (-Math.PI / 2 + Math.Atan2(Math.Sqrt(pX * pX + pY0 * pY0), 1))
 
                                     newZ = -dir * Math.Atan2(pX, pY0) + angX0
                                     tmp1 = Math.Sin(newZ) * Math.Cos(newX)

@@ -715,7 +715,7 @@ Public Class frmMain
                 ' the order of the _f, _r, _b, _l, _u, _d suffixes.
                 If face = 0 Then
                     bmindex = 6 * pair + (0)
-                    rotation = -1.5707963267949
+                    rotation = -Math.PI / 2
                 End If
                 If face = 1 Then
                     bmindex = 6 * pair + (5)
@@ -724,27 +724,27 @@ Public Class frmMain
 
                 If face = 2 Then
                     bmindex = 6 * pair + (1)
-                    rotation = 1.5707963267949
+                    rotation = Math.PI / 2
                 End If
                 If face = 3 Then
                     bmindex = 6 * pair + (4)
-                    rotation = 1.5707963267949 * 2
+                    rotation = Math.PI
                 End If
 
                 'north/south pole
                 If face = 4 Then
                     bmindex = 6 * pair + (2)
-                    rotation = 1.5707963267949 * 2
+                    rotation = Math.PI
                     zen = 1
                     ' In separate-files mode the pole faces get other rotations: 270° and 90°
                     ' instead of 180° and 0°.
-                    If seperateFiles Then rotation = 3 * 1.5707963267949
+                    If seperateFiles Then rotation = 3 * Math.PI / 2
                 End If
                 If face = 5 Then
                     bmindex = 6 * pair + (3)
                     rotation = 0
                     zen = -1
-                    If seperateFiles Then rotation = 1 * 1.5707963267949
+                    If seperateFiles Then rotation = Math.PI / 2
                 End If
 
                 'switch target
