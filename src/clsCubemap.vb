@@ -98,8 +98,6 @@ Public Class clsCubemap
     ''' </summary>
     Public Sub mapSphereToCube(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal widthAngle As Single, ByVal heightAngle As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
         ' Source pixels per radian. Example: width 4096 and widthAngle 2π give about 651.9, so
         ' newX = π/2 lands at column 2048 − 1024 = 1024.
         Dim mapFactorW = sourceWidth / (widthAngle), mapFactorH = sourceHeight / heightAngle
@@ -142,7 +140,7 @@ Public Class clsCubemap
                                             mappedY0 = Math.Floor(newY * mapFactorH + 0.5 * sourceHeight)
 
 
-                                            If (mappedY0 < 0) OrElse (mappedY0 >= wdt1) OrElse (mappedX < 0 Or mappedX >= wdt2) Then Continue For
+                                            If (mappedY0 < 0) OrElse (mappedY0 >= sourceHeight) OrElse (mappedX < 0 Or mappedX >= sourceWidth) Then Continue For
 
                                             ' Row-major with padded rows, 3 bytes per pixel.
                                             ' Example: stride 12288, mappedY0 = 10, mappedX = 5
@@ -169,8 +167,6 @@ Public Class clsCubemap
     ''' </summary>
     Public Sub mapSphereToCubePole(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal dir As Single, ByVal widthAngle As Single, ByVal heightAngle As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
         Dim mapFactorW = sourceWidth / (widthAngle), mapFactorH = sourceHeight / heightAngle
 
         Dim aliasScaleY = 1 / sz
@@ -185,7 +181,6 @@ Public Class clsCubemap
                                 Dim pY As Double
                                 Dim pZ As Double
 
-                                Dim point3Norm As Double
                                 Dim newY As Double
                                 Dim newZ As Double
 
@@ -199,10 +194,6 @@ Public Class clsCubemap
                                             pX = 2 * (CSng(x + aliasScaleX * xx) * aliasScaleY - 0.5)
                                             pZ = 1 'projection plane for alias steps should be at z = 1
 
-                                            'First transform into radius of sphere 1
-
-                                            point3Norm = Math.Sqrt(pX * pX + pY * pY + pZ * pZ)
-
                                             ' Angle from the face centre minus π/2. At the centre,
                                             ' pX = pY = 0 gives −dir × π/2; with heightAngle = π
                                             ' and dir = 1 that is source row 0.
@@ -213,17 +204,13 @@ Public Class clsCubemap
                                             If (newY >= Math.PI) Then newY -= 2 * Math.PI  'wartości newX powinny być w przedziale <-Math.PI<--> Math.PI>, tu może się zdarzyć, że są poza tym przedziałem
 
                                             mappedX = Math.Floor(-newY * mapFactorW + 0.5 * sourceWidth)  'newX powinno być od -Math.PI do Math.PI tu*mapFactorW sprowadzamy np. do -1024 - 1024, przesuwamy o widthsource/2 := 1024 do 0-2048, pi := 3 128
-                                            If x = sz - 1 Then x = x
                                             mappedY0 = Math.Floor(newZ * mapFactorH + 0.5 * sourceHeight)
 
 
-                                            If (mappedY0 >= wdt1) OrElse (mappedY0 < 0) Then Continue For
-                                            If (mappedX < 0 OrElse mappedX >= wdt2) Then
-                                                Dim test As Integer = Math.Floor(-newY * mapFactorW + 0.5 * sourceWidth)
+                                            If (mappedY0 >= sourceHeight) OrElse (mappedY0 < 0) Then Continue For
+                                            If (mappedX < 0 OrElse mappedX >= sourceWidth) Then
                                                 Continue For
                                             End If
-
-                                            If x = 1535 Then x = x
 
                                             rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
                                             rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
@@ -246,9 +233,7 @@ Public Class clsCubemap
     ''' </summary>
     Public Sub mapPlanarToCube(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal zValue As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
-        Dim mapFactorW = sourceWidth / (2 * Math.PI), mapFactorH = CSng(1 / sz), pi180 = 1.5707177909053511
+        Dim mapFactorH = CSng(1 / sz), pi180 = 1.5707177909053511
 
         Dim aliasScale = 1 / aliasingStepsY
         Dim aliasScaleX = 1 / aliasingStepsX
@@ -289,11 +274,11 @@ Public Class clsCubemap
                                             ' instead of flooring, so −0.4 becomes 0 and passes
                                             ' the bounds check. Example: zValue = 1000, newX =
                                             ' π/4, width 2000 gives −1000 + 1000 = 0.
-                                            mappedX = -zValue * Math.Tan(newX) + 0.5 * wdt2
-                                            mappedY0 = zValue * Math.Tan(newY) / Math.Cos(newX) + 0.5 * wdt1
+                                            mappedX = -zValue * Math.Tan(newX) + 0.5 * sourceWidth
+                                            mappedY0 = zValue * Math.Tan(newY) / Math.Cos(newX) + 0.5 * sourceHeight
 
 
-                                            If (mappedY0 < 0) OrElse (mappedY0 >= wdt1) OrElse (mappedX < 0 Or mappedX >= wdt2) Then Continue For
+                                            If (mappedY0 < 0) OrElse (mappedY0 >= sourceHeight) OrElse (mappedX < 0 Or mappedX >= sourceWidth) Then Continue For
 
                                             rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
                                             rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
@@ -311,8 +296,6 @@ Public Class clsCubemap
 
     Public Sub mapPlanarToCubePole(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal dir As Single, ByVal zValue As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
         Dim mapFactorH = CSng(1 / sz)
 
         Dim aliasScale = 1 / aliasingStepsY
@@ -328,8 +311,7 @@ Public Class clsCubemap
 
                                 Dim pX As Single,
                                     pY As Single,
-                                    pZ As Single,
-                                    point3Norm As Single
+                                    pZ As Single
 
                                 Dim newY As Single,
                                     newZ As Single
@@ -342,8 +324,6 @@ Public Class clsCubemap
                                             pY = 2 * (CSng(y + aliasScale * aliasStep) * mapFactorH - 0.5F)
                                             pZ = 1
 
-                                            point3Norm = Math.Sqrt(pX * pX + pY * pY + pZ * pZ)
-
                                             newZ = dir * (-Math.PI / 2 + Math.Atan2(Math.Sqrt(pX * pX + pY * pY), pZ))
 
                                             newY = dir * Math.Atan2(pX, pY) + angX0
@@ -354,11 +334,11 @@ Public Class clsCubemap
                                             ' finite, as in mapPlanarToCube.
                                             If newY > 1.57 Or newY < -1.57 Or newZ > 1.57 Or newZ < -1.57 Then Continue For
 
-                                            mappedX = -zValue * Math.Tan(newY) + 0.5 * wdt2
-                                            mappedY0 = zValue * Math.Tan(newZ) / Math.Cos(newY) + 0.5 * wdt1
+                                            mappedX = -zValue * Math.Tan(newY) + 0.5 * sourceWidth
+                                            mappedY0 = zValue * Math.Tan(newZ) / Math.Cos(newY) + 0.5 * sourceHeight
 
 
-                                            If (mappedY0 < 0) OrElse (mappedY0 >= wdt1) OrElse (mappedX < 0 Or mappedX >= wdt2) Then Continue For
+                                            If (mappedY0 < 0) OrElse (mappedY0 >= sourceHeight) OrElse (mappedX < 0 Or mappedX >= sourceWidth) Then Continue For
 
                                             rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
                                             rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
@@ -382,11 +362,7 @@ Public Class clsCubemap
     ''' </summary>
     Public Sub mapFisheyeToCube(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal zValue As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
-        Dim mapFactorW = sourceWidth / (2 * Math.PI), mapFactorH = CSng(1 / sz)
-
-        zValue = 1095.5414F
+        Dim mapFactorH = CSng(1 / sz)
 
 
         Parallel.For(0, sz, Sub(y)
@@ -414,15 +390,13 @@ Public Class clsCubemap
                                         rgbValuesTarget(step1 + 3 * x + 2) = 200
                                     Else
 
-                                        If angX0 = 0 And x = 600 Then angX0 = angX0
-
                                         If iii < 0 Then iii += 2 * Math.PI
 
 
-                                        Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
-                                        Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
+                                        Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
+                                        Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
 
-                                        If (mappedXXX < 0 OrElse mappedXXX >= wdt2) OrElse (mappedYYY < 0 OrElse mappedYYY >= wdt1) Then Continue For
+                                        If (mappedXXX < 0 OrElse mappedXXX >= sourceWidth) OrElse (mappedYYY < 0 OrElse mappedYYY >= sourceHeight) Then Continue For
 
                                         rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
                                         rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
@@ -443,10 +417,6 @@ Public Class clsCubemap
     ''' finishingPass must not follow.
     ''' </summary>
     Public Sub mapFisheyeToEquirectangular(ByVal sz As Integer, ByVal calibration As clsFisheyeCalibration, ByVal pointAngleY As Single)
-
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
-        Dim mapFactorW = sourceWidth / (2 * Math.PI), mapFactorH = CSng(1 / sz)
 
         Dim start As Integer = 0.5 * sz
 
@@ -487,10 +457,10 @@ Public Class clsCubemap
                                     ' Image radius is radius180 × sin of the off-axis angle.
                                     ' Example: a direction 30° off axis lands 0.5 × radius180 from
                                     ' the image centre.
-                                    Dim mappedXXX As Integer = calibration.radius180 * Math.Sin(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * wdt2
-                                    Dim mappedYYY As Integer = calibration.radius180 * Math.Cos(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * wdt1
+                                    Dim mappedXXX As Integer = calibration.radius180 * Math.Sin(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceWidth
+                                    Dim mappedYYY As Integer = calibration.radius180 * Math.Cos(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceHeight
 
-                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < wdt2 And mappedYYY < wdt1 Then
+                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < sourceWidth And mappedYYY < sourceHeight Then
                                         rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
                                         rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
                                         rgbValuesTarget(step1 + 3 * x + 2) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 2)
@@ -509,9 +479,6 @@ Public Class clsCubemap
     ''' </summary>
     Public Sub mapFisheyeToCubePole(ByVal x0 As Integer, sz As Integer, ByVal angX0 As Single, ByVal dir As Single, ByVal zValue As Single)
 
-        Dim wdt1 = bmSource.Height, wdt2 = bmSource.Width
-
-
         Dim mapFactorXY = CSng(1 / sz)
 
 
@@ -519,8 +486,7 @@ Public Class clsCubemap
                                 Dim step1 As Integer = y * byteWidthTarget + 3 * x0
 
                                 Dim pX As Single,
-                                    pY0 As Single,
-                                    point3Norm As Single
+                                    pY0 As Single
 
                                 Dim newX As Single,
                                     newZ As Single,
@@ -531,8 +497,6 @@ Public Class clsCubemap
                                     pX = 2 * (x * mapFactorXY - 0.5F)
                                     pY0 = 2 * (y * mapFactorXY - 0.5F)
 
-                                    point3Norm = Math.Sqrt(pX * pX + pY0 * pY0 + 1)
-
                                     newX = dir * (-Math.PI / 2 + Math.Atan2(Math.Sqrt(pX * pX + pY0 * pY0), 1))
 
                                     newZ = -dir * Math.Atan2(pX, pY0) + angX0
@@ -540,10 +504,10 @@ Public Class clsCubemap
                                     tmp2 = Math.Sin(newX)
                                     Dim iii As Single = Math.Atan2(tmp1, tmp2)
                                     If iii < 0 Then iii += 2 * Math.PI
-                                    Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt2
-                                    Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * wdt1
+                                    Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
+                                    Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
 
-                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < wdt2 And mappedYYY < wdt1 Then
+                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < sourceWidth And mappedYYY < sourceHeight Then
                                         rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
                                         rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
                                         rgbValuesTarget(step1 + 3 * x + 2) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 2)
@@ -567,7 +531,6 @@ Public Class clsCubemap
             End Try
             bmpDataSource = Nothing
         End If
-        Dim i(0) As Object
         clearMemory()
     End Sub
 
