@@ -102,7 +102,7 @@ Public Class clsCubemap
         ' newX = π/2 lands at column 2048 − 1024 = 1024.
         Dim mapFactorW = sourceWidth / (widthAngle), mapFactorH = sourceHeight / heightAngle
 
-        Dim aliasScaleY = 1 / sz
+        Dim pixelScale = 1 / sz
         Dim aliasScale = 1 / aliasingStepsY
         Dim aliasScaleX = 1 / aliasingStepsX
 
@@ -113,7 +113,7 @@ Public Class clsCubemap
                                 Dim mappedX As Integer, mappedY0 As Integer
                                 Dim pX As Double
 
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 For aliasStep As Integer = 0 To aliasingStepsY - 1
 
@@ -122,8 +122,8 @@ Public Class clsCubemap
                                             ' Face coordinate in [−1, 1). Example: sz = 4, two X
                                             ' steps, x = 0, xx = 1: (0 + 0.5) / 4 = 0.125, so pX =
                                             ' 2 × (0.125 − 0.5) = −0.75.
-                                            pX = 2 * (CSng(x + aliasScaleX * xx) * aliasScaleY - 0.5)
-                                            Dim pY0 = 2 * (CSng(y + aliasScale * aliasStep) * aliasScaleY - 0.5)
+                                            pX = 2 * (CSng(x + aliasScaleX * xx) * pixelScale - 0.5)
+                                            Dim pY0 = 2 * (CSng(y + aliasScale * aliasStep) * pixelScale - 0.5)
 
 
                                             Dim newX = Math.Atan(pX) + angX0
@@ -145,9 +145,9 @@ Public Class clsCubemap
                                             ' Row-major with padded rows, 3 bytes per pixel.
                                             ' Example: stride 12288, mappedY0 = 10, mappedX = 5
                                             ' gives byte 122895.
-                                            rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
+                                            rgbValuesTargetTemp(rowStart + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
 
                                         Next
 
@@ -169,7 +169,7 @@ Public Class clsCubemap
 
         Dim mapFactorW = sourceWidth / (widthAngle), mapFactorH = sourceHeight / heightAngle
 
-        Dim aliasScaleY = 1 / sz
+        Dim pixelScale = 1 / sz
         Dim aliasScale = 1 / aliasingStepsY
         Dim aliasScaleX = 1 / aliasingStepsX
 
@@ -184,14 +184,14 @@ Public Class clsCubemap
                                 Dim newY As Double
                                 Dim newZ As Double
 
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 For aliasStep As Integer = 0 To aliasingStepsY - 1
-                                    pY = 2 * (CSng(y + aliasScale * aliasStep) * aliasScaleY - 0.5)
+                                    pY = 2 * (CSng(y + aliasScale * aliasStep) * pixelScale - 0.5)
 
                                     For x As Integer = 0 To sz - 1
                                         For xx = 0 To aliasingStepsX - 1 Step 1
-                                            pX = 2 * (CSng(x + aliasScaleX * xx) * aliasScaleY - 0.5)
+                                            pX = 2 * (CSng(x + aliasScaleX * xx) * pixelScale - 0.5)
                                             pZ = 1 'projection plane for alias steps should be at z = 1
 
                                             ' Angle from the face centre minus π/2. At the centre,
@@ -212,9 +212,9 @@ Public Class clsCubemap
                                                 Continue For
                                             End If
 
-                                            rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
+                                            rgbValuesTargetTemp(rowStart + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
 
                                         Next
 
@@ -250,7 +250,7 @@ Public Class clsCubemap
                                 Dim newX As Single,
                                     newY As Single
 
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 For aliasStep As Integer = 0 To aliasingStepsY - 1
 
@@ -280,9 +280,9 @@ Public Class clsCubemap
 
                                             If (mappedY0 < 0) OrElse (mappedY0 >= sourceHeight) OrElse (mappedX < 0 Or mappedX >= sourceWidth) Then Continue For
 
-                                            rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
+                                            rgbValuesTargetTemp(rowStart + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
 
                                         Next
 
@@ -304,7 +304,7 @@ Public Class clsCubemap
 
         Parallel.For(0, sz, Sub(y)
 
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 Dim mappedX As Integer,
                                     mappedY0 As Integer
@@ -340,9 +340,9 @@ Public Class clsCubemap
 
                                             If (mappedY0 < 0) OrElse (mappedY0 >= sourceHeight) OrElse (mappedX < 0 Or mappedX >= sourceWidth) Then Continue For
 
-                                            rgbValuesTargetTemp(step1 + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
-                                            rgbValuesTargetTemp(step1 + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
+                                            rgbValuesTargetTemp(rowStart + 3 * x) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 1) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 1)
+                                            rgbValuesTargetTemp(rowStart + 3 * x + 2) += rgbValuesSource(mappedY0 * byteWidthSource + mappedX * 3 + 2)
 
                                         Next
 
@@ -366,7 +366,7 @@ Public Class clsCubemap
 
 
         Parallel.For(0, sz, Sub(y)
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 Dim pX As Single,
                                     pY As Single,
@@ -380,27 +380,27 @@ Public Class clsCubemap
                                     newX = Math.Atan2(pY, Math.Sqrt(1 + pX * pX))
                                     Dim tmp1 As Single = Math.Sin(newY) * Math.Cos(newX)
                                     Dim tmp2 As Single = Math.Sin(newX)
-                                    Dim iii As Single = Math.Atan2(tmp1, tmp2)
+                                    Dim azimuth As Single = Math.Atan2(tmp1, tmp2)
 
                                     ' Directions behind the lens get a fixed fill; in
                                     ' Format24bppRgb the byte order is blue, green, red.
                                     If (Math.Cos(newY)) < 0 Then
-                                        rgbValuesTarget(step1 + 3 * x) = 100
-                                        rgbValuesTarget(step1 + 3 * x + 1) = 60
-                                        rgbValuesTarget(step1 + 3 * x + 2) = 200
+                                        rgbValuesTarget(rowStart + 3 * x) = 100
+                                        rgbValuesTarget(rowStart + 3 * x + 1) = 60
+                                        rgbValuesTarget(rowStart + 3 * x + 2) = 200
                                     Else
 
-                                        If iii < 0 Then iii += 2 * Math.PI
+                                        If azimuth < 0 Then azimuth += 2 * Math.PI
 
 
-                                        Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
-                                        Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
+                                        Dim mappedX As Integer = fisheye.radius180 * Math.Sin(azimuth) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
+                                        Dim mappedY As Integer = fisheye.radius180 * Math.Cos(azimuth) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
 
-                                        If (mappedXXX < 0 OrElse mappedXXX >= sourceWidth) OrElse (mappedYYY < 0 OrElse mappedYYY >= sourceHeight) Then Continue For
+                                        If (mappedX < 0 OrElse mappedX >= sourceWidth) OrElse (mappedY < 0 OrElse mappedY >= sourceHeight) Then Continue For
 
-                                        rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
-                                        rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
-                                        rgbValuesTarget(step1 + 3 * x + 2) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 2)
+                                        rgbValuesTarget(rowStart + 3 * x) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3)
+                                        rgbValuesTarget(rowStart + 3 * x + 1) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 1)
+                                        rgbValuesTarget(rowStart + 3 * x + 2) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 2)
 
                                     End If
 
@@ -434,7 +434,7 @@ Public Class clsCubemap
 
                                 Dim angularSinus As Single = Math.Sin(angularY)
 
-                                Dim step1 As Integer = y * byteWidthTarget
+                                Dim rowStart As Integer = y * byteWidthTarget
                                 Dim tmp As Single
 
                                 For x As Integer = start To last - 1
@@ -452,18 +452,18 @@ Public Class clsCubemap
                                     ' the axis, so it is not drawn.
                                     If tmpX2 < 0 Then Continue For
 
-                                    Dim angX2 As Single = Math.Atan2(tmpX1, tmp)
+                                    Dim azimuth As Single = Math.Atan2(tmpX1, tmp)
 
                                     ' Image radius is radius180 × sin of the off-axis angle.
                                     ' Example: a direction 30° off axis lands 0.5 × radius180 from
                                     ' the image centre.
-                                    Dim mappedXXX As Integer = calibration.radius180 * Math.Sin(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceWidth
-                                    Dim mappedYYY As Integer = calibration.radius180 * Math.Cos(angX2) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceHeight
+                                    Dim mappedX As Integer = calibration.radius180 * Math.Sin(azimuth) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceWidth
+                                    Dim mappedY As Integer = calibration.radius180 * Math.Cos(azimuth) * Math.Sin(Math.Acos(tmpX2)) + 0.5 * sourceHeight
 
-                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < sourceWidth And mappedYYY < sourceHeight Then
-                                        rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
-                                        rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
-                                        rgbValuesTarget(step1 + 3 * x + 2) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 2)
+                                    If mappedX >= 0 And mappedY >= 0 And mappedX < sourceWidth And mappedY < sourceHeight Then
+                                        rgbValuesTarget(rowStart + 3 * x) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3)
+                                        rgbValuesTarget(rowStart + 3 * x + 1) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 1)
+                                        rgbValuesTarget(rowStart + 3 * x + 2) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 2)
                                     End If
 
                                 Next
@@ -483,7 +483,7 @@ Public Class clsCubemap
 
 
         Parallel.For(0, sz, Sub(y)
-                                Dim step1 As Integer = y * byteWidthTarget + 3 * x0
+                                Dim rowStart As Integer = y * byteWidthTarget + 3 * x0
 
                                 Dim pX As Single,
                                     pY0 As Single
@@ -502,15 +502,15 @@ Public Class clsCubemap
                                     newZ = -dir * Math.Atan2(pX, pY0) + angX0
                                     tmp1 = Math.Sin(newZ) * Math.Cos(newX)
                                     tmp2 = Math.Sin(newX)
-                                    Dim iii As Single = Math.Atan2(tmp1, tmp2)
-                                    If iii < 0 Then iii += 2 * Math.PI
-                                    Dim mappedXXX As Integer = fisheye.radius180 * Math.Sin(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
-                                    Dim mappedYYY As Integer = fisheye.radius180 * Math.Cos(iii) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
+                                    Dim azimuth As Single = Math.Atan2(tmp1, tmp2)
+                                    If azimuth < 0 Then azimuth += 2 * Math.PI
+                                    Dim mappedX As Integer = fisheye.radius180 * Math.Sin(azimuth) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceWidth
+                                    Dim mappedY As Integer = fisheye.radius180 * Math.Cos(azimuth) * Math.Sqrt(tmp1 * tmp1 + tmp2 * tmp2) + 0.5 * sourceHeight
 
-                                    If mappedXXX >= 0 And mappedYYY >= 0 And mappedXXX < sourceWidth And mappedYYY < sourceHeight Then
-                                        rgbValuesTarget(step1 + 3 * x) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3)
-                                        rgbValuesTarget(step1 + 3 * x + 1) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 1)
-                                        rgbValuesTarget(step1 + 3 * x + 2) = rgbValuesSource(mappedYYY * byteWidthSource + mappedXXX * 3 + 2)
+                                    If mappedX >= 0 And mappedY >= 0 And mappedX < sourceWidth And mappedY < sourceHeight Then
+                                        rgbValuesTarget(rowStart + 3 * x) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3)
+                                        rgbValuesTarget(rowStart + 3 * x + 1) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 1)
+                                        rgbValuesTarget(rowStart + 3 * x + 2) = rgbValuesSource(mappedY * byteWidthSource + mappedX * 3 + 2)
                                     End If
 
                                 Next
