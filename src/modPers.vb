@@ -92,8 +92,8 @@ Module modPers
         Const offSet As Integer = 60   ' avoid missing the ring
         Dim yOff As Integer
 
-        Dim leftSum As Integer = 0
-        Dim rightSum As Integer = 0
+        Dim ringSum As Integer = 0
+        Dim outsideSum As Integer = 0
         Dim ny, nx As Integer
 
         ny = b.Height / 2  ' assuming the center of the circle is at the center of the photo
@@ -110,14 +110,14 @@ Module modPers
             ' determine the two x values of where circle circumference and scan line passes
             radius = Math.Sqrt(r * r - yOff * yOff)
 
-            leftSum += (CInt(b.GetPixel(nx - radius, y).R) + b.GetPixel(nx - radius, y).G) + b.GetPixel(nx - radius, y).B
-            leftSum += (CInt(b.GetPixel(nx + radius, y).R) + b.GetPixel(nx + radius, y).G) + b.GetPixel(nx + radius, y).B
-            rightSum += (CInt(b.GetPixel(nx - radius - offSet, y).R) + b.GetPixel(nx - radius - offSet, y).G) + b.GetPixel(nx - radius - offSet, y).B
-            rightSum += (CInt(b.GetPixel(nx + radius + offSet, y).R) + b.GetPixel(nx + radius + offSet, y).G) + b.GetPixel(nx + radius + offSet, y).B
+            ringSum += (CInt(b.GetPixel(nx - radius, y).R) + b.GetPixel(nx - radius, y).G) + b.GetPixel(nx - radius, y).B
+            ringSum += (CInt(b.GetPixel(nx + radius, y).R) + b.GetPixel(nx + radius, y).G) + b.GetPixel(nx + radius, y).B
+            outsideSum += (CInt(b.GetPixel(nx - radius - offSet, y).R) + b.GetPixel(nx - radius - offSet, y).G) + b.GetPixel(nx - radius - offSet, y).B
+            outsideSum += (CInt(b.GetPixel(nx + radius + offSet, y).R) + b.GetPixel(nx + radius + offSet, y).G) + b.GetPixel(nx + radius + offSet, y).B
 
 
         Next
-        If leftSum > 2 * rightSum Then
+        If ringSum > 2 * outsideSum Then
             isFishEye = True
         Else
             isFishEye = False
